@@ -367,6 +367,7 @@ Public Class frmMain
         Dim TempVal As Integer
         Dim TempVal2 As Integer
         Dim SW As StreamWriter = System.IO.File.CreateText(Filename2)
+        SW.NewLine = vbCrLf
         Dim counta As Integer
         ' The scan steps through 4-byte words. Example: MetaSize 16 gives counta 0 to 3, four
         ' words.
@@ -420,12 +421,14 @@ Public Class frmMain
             Next counta
         Else
             MsgBox("Meta being injected is larger than the current meta. Cannot inject.", MsgBoxStyle.OKOnly Or MsgBoxStyle.Critical, "Error")
-            Exit Function
+            MetaFile.Close()
+            MapFile.Close()
+            Return "Cannot inject."
         End If
         ' A shorter meta has the rest of the old meta's space zero-filled. CByte("0") is 0.
         If (MetaFile.BaseStream.Length < Me.TagInfo.MetaSize) Then
-            MapFile.BaseStream.Seek(Me.TagInfo.MetaOffset + MetaFile.BaseStream.Length - 1, SeekOrigin.Begin)
-            For counta = 0 To CInt(Me.TagInfo.MetaSize - MetaFile.BaseStream.Length)
+            MapFile.BaseStream.Seek(Me.TagInfo.MetaOffset + MetaFile.BaseStream.Length, SeekOrigin.Begin)
+            For counta = 1 To CInt(Me.TagInfo.MetaSize - MetaFile.BaseStream.Length)
                 MapFile.BaseStream.WriteByte(CByte("0"))
             Next counta
         End If
@@ -437,10 +440,6 @@ Public Class frmMain
         fs2.Close()
         MapFile = Nothing
         fs2 = Nothing
-        ' The meta is reread from the map and rescanned so the dependency list shows the injected
-        ' data.
-        GetMeta(Application.StartupPath & "\test.txt")
-        ScanMeta(Application.StartupPath & "\test.txt")
     End Function
 
     Public Function GetMeta(ByVal Filename) As String
@@ -724,6 +723,7 @@ Public Class frmMain
         Dim TempVal As Integer
         Dim TempVal2 As Integer
         Dim SW As StreamWriter = System.IO.File.CreateText(Filename2)
+        SW.NewLine = vbCrLf
         Dim counta As Integer
         For counta = 0 To ((MetaSize - 4) / 4)
             reader.BaseStream.Seek(counta * 4, SeekOrigin.Begin)
@@ -1411,8 +1411,12 @@ failure:
 
         ' Injection must come first: FixReflexives overwrites words inside the freshly injected
         ' bytes.
-        InjectMeta(ofdOpen.FileName)
+        If InjectMeta(ofdOpen.FileName) <> "" Then Exit Sub
         FixReflexives(ofdOpen.FileName & ".data")
+        ' The meta is reread from the map and rescanned so the dependency list shows the injected
+        ' data.
+        GetMeta(Application.StartupPath & "\test.txt")
+        ScanMeta(Application.StartupPath & "\test.txt")
 
         MsgBox("Injecting Meta Done.")
     End Sub
