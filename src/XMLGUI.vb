@@ -26,7 +26,9 @@ Namespace XMLLib
             Me.Size = New Size(254, 470)
             Dim doc As New XmlDocument()
             doc.Load(Plugin)
-            Dim reader As New BinaryReader(New FileStream(MapFile, FileMode.Open))
+            Dim reader As BinaryReader
+            Dim fs As New FileStream(MapFile, FileMode.Open)
+            reader = New BinaryReader(fs)
             Dim top As Integer = 8
             For Each value As XmlElement In doc.DocumentElement.SelectNodes("value")
                 Dim lbl As New Label()
@@ -50,6 +52,7 @@ Namespace XMLLib
                 top = top + 48
             Next value
             reader.Close()
+            fs.Close()
             btnSave = New Button()
             btnSave.BackColor = Color.FromArgb(160, 204, 235)
             btnSave.FlatStyle = FlatStyle.Flat
@@ -64,7 +67,9 @@ Namespace XMLLib
         End Sub
 
         Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
-            Dim writer As New BinaryWriter(New FileStream(MapFile, FileMode.Open))
+            Dim writer As BinaryWriter
+            Dim fs As New FileStream(MapFile, FileMode.Open)
+            writer = New BinaryWriter(fs)
             For Each txt As Control In Controls
                 If TypeOf txt.Tag Is XmlElement Then
                     writer.BaseStream.Seek(MetaOffset + CInt(txt.Tag.GetAttribute("offset")), SeekOrigin.Begin)
@@ -76,6 +81,7 @@ Namespace XMLLib
                 End If
             Next txt
             writer.Close()
+            fs.Close()
         End Sub
     End Class
 
