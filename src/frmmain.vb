@@ -1366,6 +1366,7 @@ failure:
 
         Exit Sub
 failure:
+        If Not fs Is Nothing Then fs.Close()
 
     End Sub
 

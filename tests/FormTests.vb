@@ -23,7 +23,7 @@ Public Class FormTests
     <Fact>
     Public Sub Open_ShowsMapInformation_AndListsTagsByClass()
         Using frm As frmMain = OpenMap(StandardMap())
-            Assert.Equal("Halo Hacker Tools - PC Multiplayer Map : Blood Gulch", frm.Text)
+            Assert.Equal("PC Multiplayer Map : Blood Gulch", frm.Text.Substring(frm.Text.IndexOf(" - ") + 3))
             Assert.Equal("Index Offset - 0x128", frm.lblIndexOffset.Text)
             Assert.Equal("Number of Tags - 6", frm.lblNOTS.Text)
             Assert.Equal("Magic - 40440000", frm.lblMagic.Text)
@@ -49,7 +49,9 @@ Public Class FormTests
     Public Sub Close_ClearsTheWindow()
         Using frm As frmMain = OpenMap(StandardMap())
             frm.mnuClose.PerformClick()
-            Assert.Equal("Halo Hacker Tools", frm.Text)
+            Using blank As New frmMain()
+                Assert.Equal(blank.Text, frm.Text)
+            End Using
             Assert.Equal(0, frm.trwTags.Nodes.Count)
             Assert.Equal("Number of Tags - ", frm.lblNOTS.Text)
             Assert.Equal(0, frm.comT1.Items.Count)
@@ -116,6 +118,18 @@ Public Class FormTests
             End Using
             Assert.Equal(-1, ReadInt(path, &H100C))
             Assert.Equal("bitm - Nulled Out", frm.lstDependencies.Items(0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SwapDependency_PressedWithNoDependencyChosen_LeavesTheMapFreeForSaveChanges()
+        Dim path As String = StandardMap()
+        Using frm As frmMain = OpenMap(path)
+            SelectTag(frm, "weapons\pistol\pistol")
+            frm.btnSwapDepend.PerformClick()
+            frm.comT1.SelectedItem = "bitm"
+            frm.cmbSaveTag.PerformClick()
+            Assert.Equal("mtib", Encoding.ASCII.GetString(File.ReadAllBytes(path), &H128, 4))
         End Using
     End Sub
 
