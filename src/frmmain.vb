@@ -1197,6 +1197,7 @@ Public Class frmMain
             comT3.Items.Add(temp)
         Else
             MsgBox("Error: Map is Compressed!")
+            fs.Close()
         End If
     End Sub
 

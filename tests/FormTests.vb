@@ -40,7 +40,10 @@ Public Class FormTests
         MakeMap(path, True, "weap", "weapons\pistol\pistol", WeapMeta())
         Messages.Clear()
         Using frm As frmMain = OpenMap(path)
-            Assert.Equal({"Error: Map is Compressed!"}, Messages)
+            Using Answer(path)
+                frm.mnuOpen.PerformClick()
+            End Using
+            Assert.Equal({"Error: Map is Compressed!", "Error: Map is Compressed!"}, Messages)
             Assert.Equal(0, frm.trwTags.Nodes.Count)
         End Using
     End Sub
