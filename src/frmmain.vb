@@ -28,6 +28,7 @@ Public Class frmMain
     Public TagInfo As TagInfoStruct
     Public GUI
     Public lasttag As String
+    Public Scanning As Boolean
 
     <STAThread()> Public Shared Sub Main()
         System.Windows.Forms.Application.Run(New frmMain)
@@ -522,6 +523,7 @@ Public Class frmMain
         lblIdent.Text = "Identifier - "
         lblMetaSize.Text = "Meta Size - "
         txtFilename.Text = ""
+        TagInfo = Nothing
         comT1.Items.Clear()
         comT2.Items.Clear()
         comT3.Items.Clear()
@@ -772,7 +774,9 @@ Public Class frmMain
     ''' </summary>
     Public Function IsTag(ByVal Tag) As Boolean
         IsTag = False
+        Scanning = True
         System.Windows.Forms.Application.DoEvents()
+        Scanning = False
         If Tag = "bitm" Then
             IsTag = True
         End If
@@ -1050,6 +1054,7 @@ Public Class frmMain
         lblIdent.Text = "Identifier - "
         lblMetaSize.Text = "Meta Size - "
         txtFilename.Text = ""
+        TagInfo = Nothing
         comT1.Items.Clear()
         comT2.Items.Clear()
         comT3.Items.Clear()
@@ -1213,6 +1218,7 @@ Public Class frmMain
         lblIdent.Text = "Identifier - "
         lblMetaSize.Text = "Meta Size - "
         txtFilename.Text = ""
+        TagInfo = Nothing
         comT1.Items.Clear()
         comT2.Items.Clear()
         comT3.Items.Clear()
@@ -1228,6 +1234,10 @@ Public Class frmMain
 
 #Region "Tag Viewer"
 
+    Private Sub trwTags_BeforeSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles trwTags.BeforeSelect
+        e.Cancel = Scanning
+    End Sub
+
     Private Sub trwTags_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles trwTags.AfterSelect
         ' Only child nodes carry a numeric Tag; class root nodes hold their code.
         If IsNumeric(e.Node.Tag) = True Then
@@ -1240,6 +1250,7 @@ Public Class frmMain
                 TagInfo.TagType2 = GetTagType2(Val(e.Node.Tag))
                 TagInfo.TagType3 = GetTagType3(Val(e.Node.Tag))
                 TagInfo.MetaSize = 0
+                txtFilename.MaxLength = Len(TagInfo.Filename)
                 lblMetaOffset.Text = "Meta Offset - 0x" & Hex(TagInfo.MetaOffset)
                 lblOffset.Text = "Offset - 0x" & Hex(GetSwapOffset(Val(e.Node.Tag)))
                 lblValue.Text = "Value - " & SwapEndian(SpaceInt(Hex(GetSwapValue(Val(e.Node.Tag)))), True)
@@ -1379,6 +1390,7 @@ failure:
 #End Region
 
     Private Sub cmbSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSave.Click
+        If TagInfo.TagNumber = 0 Then Exit Sub
         If Not chkRecursive.Checked Then
 
             Dim FirstTemp() As String = Split(trwTags.SelectedNode.Text, "\")
@@ -1405,6 +1417,7 @@ failure:
     End Sub
 
     Private Sub cmbInject_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbInject.Click
+        If TagInfo.TagNumber = 0 Then Exit Sub
         ofdOpen.FileName = ""
         ofdOpen.Filter = "Metadata File (*.meta)|*.meta"
 
@@ -1424,6 +1437,7 @@ failure:
     End Sub
 
     Private Sub cmbSaveTag_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSaveTag.Click
+        If TagInfo.TagNumber = 0 Then Exit Sub
         SetTagType1(TagInfo.TagNumber, comT1.Text)
         SetTagType2(TagInfo.TagNumber, comT2.Text)
         SetTagType3(TagInfo.TagNumber, comT3.Text)
@@ -1448,6 +1462,7 @@ failure:
             lblMetaEditorTitle.Text = "Dependency Swapper"
             EditingMode = False
         End If
+        If TagInfo.TagNumber = 0 Then Exit Sub
         If Not EditingMode Then
             GetMeta(Application.StartupPath & "\temp.meta")
             ScanMeta(Application.StartupPath & "\temp.meta")

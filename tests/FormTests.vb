@@ -50,8 +50,13 @@ Public Class FormTests
 
     <Fact>
     Public Sub Close_ClearsTheWindow()
-        Using frm As frmMain = OpenMap(StandardMap())
+        Dim path As String = StandardMap()
+        Using frm As frmMain = OpenMap(path)
+            SelectTag(frm, "weapons\pistol\pistol")
+            Dim before() As Byte = File.ReadAllBytes(path)
             frm.mnuClose.PerformClick()
+            frm.cmbSaveTag.PerformClick()
+            Assert.Equal(before, File.ReadAllBytes(path))
             Using blank As New frmMain()
                 Assert.Equal(blank.Text, frm.Text)
             End Using
@@ -74,7 +79,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub SelectTag_ShowsTagInformation_AndListsItsDependencies()
-        Using frm As frmMain = OpenMap(StandardMap())
+        Using frm As frmMain = OpenMap(StandardMap("bitm", "big", New Byte(&HFFFF) {}))
             SelectTag(frm, "weapons\pistol\pistol")
             Assert.Equal("weapons\pistol\pistol", frm.txtFilename.Text)
             Assert.Equal("weap", frm.comT1.Text)
@@ -84,6 +89,17 @@ Public Class FormTests
             Assert.Equal("Meta Size - 80 bytes", frm.lblMetaSize.Text)
             Assert.Equal("Identifier - E0000001", frm.lblIdent.Text)
             Assert.Equal({"bitm - weapons\pistol\bitmaps\pistol", "snd! - sound\pistol\fire", "bitm - Nulled Out", "bitm - Unknown Dependency"}, frm.lstDependencies.Items.Cast(Of String)())
+
+            ' A tag clicked while a meta is scanned is not selected.
+            Dim t As New Timer()
+            t.Interval = 1
+            AddHandler t.Tick, Sub()
+                                   t.Stop()
+                                   SelectTag(frm, "weapons\pistol\pistol")
+                               End Sub
+            t.Start()
+            SelectTag(frm, "big")
+            Assert.Equal("Meta Size - 65536 bytes", frm.lblMetaSize.Text)
         End Using
     End Sub
 
@@ -150,6 +166,14 @@ Public Class FormTests
             Assert.Equal(-1, BitConverter.ToInt32(map, &H18C))
             Dim sounds As TreeNode = frm.trwTags.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "[snd!] Sound")
             Assert.Contains("sound\new", sounds.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+            Dim saved() As Byte = File.ReadAllBytes(path)
+            frm.cmbSaveTag.PerformClick()
+            Assert.Equal(saved, File.ReadAllBytes(path))
+
+            SelectTag(frm, "levels\test\bsp")
+            frm.txtFilename.Text = "levels\test\bsq"
+            frm.cmbSaveTag.PerformClick()
+            Assert.Equal({"items\pistol", "levels\test\bsq"}, frm.trwTags.Nodes.Cast(Of TreeNode)().Where(Function(n) n.Text.StartsWith("[sbsp]") Or n.Text.StartsWith("[itmc]")).Select(Function(n) n.Nodes(0).Text))
         End Using
     End Sub
 
@@ -157,6 +181,7 @@ Public Class FormTests
     Public Sub SaveMeta_WritesTheMeta_AndItsReflexivesAndDependencies()
         Dim meta As String
         Using frm As frmMain = OpenMap(StandardMap())
+            frm.cmbSave.PerformClick()
             meta = SaveMeta(frm, "weapons\pistol\pistol")
         End Using
         Assert.Equal(WeapMeta(), File.ReadAllBytes(meta))
@@ -184,8 +209,9 @@ Public Class FormTests
     <Fact>
     Public Sub InjectMeta_WritesTheMeta_ZeroFillsTheRest_RebasesReflexives_AndRepointsDependencies()
         Dim path As String = StandardMap()
+        Dim meta As String
         Using frm As frmMain = OpenMap(path)
-            Dim meta As String = SaveMeta(frm, "weapons\pistol\pistol")
+            meta = SaveMeta(frm, "weapons\pistol\pistol")
             Dim saved() As Byte = File.ReadAllBytes(meta)
             BitConverter.GetBytes(&HBADF00D).CopyTo(saved, 12)
             File.WriteAllBytes(meta, saved)
@@ -201,6 +227,22 @@ Public Class FormTests
             Assert.Equal(New Byte(47) {}, map.Skip(&H10C0).Take(48))
             Assert.Equal(before.Skip(&H10F0), map.Skip(&H10F0))
             Assert.Contains("bitm - weapons\pistol\bitmaps\pistol", frm.lstDependencies.Items.Cast(Of String)())
+
+            Dim other As String = StandardMap()
+            Using Answer(other)
+                frm.mnuOpen.PerformClick()
+            End Using
+            before = File.ReadAllBytes(other)
+            Using Answer(meta)
+                frm.cmbInject.PerformClick()
+            End Using
+            Assert.Equal(before, File.ReadAllBytes(other))
+        End Using
+        Using blank As New frmMain()
+            blank.Show()
+            Using Answer(meta)
+                blank.cmbInject.PerformClick()
+            End Using
         End Using
     End Sub
 
@@ -224,6 +266,10 @@ Public Class FormTests
     Public Sub TagEditor_ShowsAndSavesThePluginValues_AndTheTitleSwitchesBack()
         Dim path As String = StandardMap()
         InstallPlugins()
+        Using blank As New frmMain()
+            Click(blank, "lblMetaEditorTitle_Click")
+            Click(blank, "lblMetaEditorTitle_Click")
+        End Using
         Using frm As frmMain = OpenMap(path)
             Click(frm, "lblMetaEditorTitle_Click")
             Assert.Equal("Tag Editor", frm.lblMetaEditorTitle.Text)
