@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 Imports System.ComponentModel
 Imports System.IO
-Imports Functions.Functions
 
 Public Class frmMain
     Inherits System.Windows.Forms.Form
@@ -556,7 +555,6 @@ Public Class frmMain
         Dim temp3 As Byte
         Dim s As String
         Dim counto As Integer
-        Dim counti As Integer
         ' First pass: one root node per distinct class, whose Tag is the class code. The same
         ' codes fill the three class combos.
         For counta = 1 To HaloMap.NOTS
@@ -630,7 +628,6 @@ Public Class frmMain
     ''' </summary>
     Public Function SaveMetaRecursive(ByVal Path, ByVal TagNumber)
         Dim folder As String
-        Dim t As String
         Dim strSplit() As String = Split(GetFilename(TagNumber), "\")
         Dim Folder2 As String
         Dim counta2 As Integer
@@ -1136,7 +1133,6 @@ Public Class frmMain
             Dim temp3 As Byte
             Dim s As String
             Dim counto As Integer
-            Dim counti As Integer
 
             For counta = 1 To HaloMap.NOTS
                 reader.BaseStream.Seek((HaloMap.IndexOffset + (((counta - 1) * &H20))), SeekOrigin.Begin)
