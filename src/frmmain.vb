@@ -94,7 +94,7 @@ Public Class frmMain
         Dim fs As New FileStream(HaloMap.MapFile, FileMode.Open)
         reader = New BinaryReader(fs)
         reader.BaseStream.Seek(HaloMap.IndexOffset + ((TagNumber - 1) * &H20) + &HC, SeekOrigin.Begin)
-        GetIdent = CInt(reader.ReadInt32())
+        GetIdent = reader.ReadInt32()
         reader.Close()
         fs.Close()
         reader = Nothing
@@ -105,8 +105,7 @@ Public Class frmMain
     ''' Computes the file offset of the +0x14 field without reading the map.
     ''' </summary>
     Public Function GetSwapOffset(ByVal TagNumber) As String
-        Dim temp As String = HaloMap.IndexOffset + ((TagNumber - 1) * &H20) + &H14
-        GetSwapOffset = temp
+        GetSwapOffset = HaloMap.IndexOffset + ((TagNumber - 1) * &H20) + &H14
     End Function
 
     Public Function GetSwapValue(ByVal TagNumber) As String
@@ -114,7 +113,7 @@ Public Class frmMain
         Dim fs As New FileStream(HaloMap.MapFile, FileMode.Open)
         reader = New BinaryReader(fs)
         reader.BaseStream.Seek(HaloMap.IndexOffset + ((TagNumber - 1) * &H20) + &H14, SeekOrigin.Begin)
-        GetSwapValue = CInt(reader.ReadInt32())
+        GetSwapValue = reader.ReadInt32()
         reader.Close()
         fs.Close()
         reader = Nothing
@@ -171,8 +170,8 @@ Public Class frmMain
         reader = New BinaryReader(fs)
         reader.BaseStream.Seek(HaloMap.IndexOffset + ((TagNumber - 1) * &H20) + &H10, SeekOrigin.Begin)
         Dim tval As Double
-        tval = CDbl(CInt(reader.ReadInt32()))
-        tval = tval - CDbl(HaloMap.Magic)
+        tval = reader.ReadInt32()
+        tval = tval - HaloMap.Magic
         reader.BaseStream.Seek(tval, SeekOrigin.Begin)
         bytetoconvert = 1
         While bytetoconvert <> 0
@@ -255,8 +254,8 @@ Public Class frmMain
         reader.BaseStream.Seek(HaloMap.IndexOffset + ((TagNumber - 1) * &H20) + &H10, SeekOrigin.Begin)
         Dim tval As Double
         Dim counta As Integer
-        tval = CDbl(reader.ReadInt32())
-        tval = tval - CDbl(HaloMap.Magic)
+        tval = reader.ReadInt32()
+        tval = tval - HaloMap.Magic
         reader.BaseStream.Seek(tval, SeekOrigin.Begin)
         If LenOfT <> MaxLen Then
             While Len(Text) <> MaxLen
@@ -306,8 +305,8 @@ Public Class frmMain
                 ' Relative targets are turned back into absolute pointers for the current
                 ' MetaOffset. Internal pointers stay valid even when the meta came from another
                 ' offset or map.
-                reader.BaseStream.Seek(Val(strSplit(1)) + CDbl(TagInfo.MetaOffset), SeekOrigin.Begin)
-                temp = CInt(Val(strSplit(2)) + CDbl(TagInfo.MetaOffset) + CDbl(HaloMap.Magic))
+                reader.BaseStream.Seek(Val(strSplit(1)) + TagInfo.MetaOffset, SeekOrigin.Begin)
+                temp = CInt(Val(strSplit(2)) + TagInfo.MetaOffset + HaloMap.Magic)
                 reader.Write(temp)
             ElseIf strSplit(0) = "Dependency" Then
                 Dim intTagIndex As Integer
@@ -315,8 +314,8 @@ Public Class frmMain
                 ' A dependency with no tag of the same class and filename is left as injected.
                 intTagIndex = LocateByTagClassAndFilename(strSplit(3), strSplit(2))
                 If intTagIndex > 0 Then
-                    reader.BaseStream.Seek(Val(strSplit(1)) + CDbl(TagInfo.MetaOffset), SeekOrigin.Begin)
-                    temp = CInt(Me.Idents(intTagIndex))
+                    reader.BaseStream.Seek(Val(strSplit(1)) + TagInfo.MetaOffset, SeekOrigin.Begin)
+                    temp = Me.Idents(intTagIndex)
                     reader.Write(temp)
                 End If
             End If
@@ -371,14 +370,14 @@ Public Class frmMain
         Dim counta As Integer
         ' The scan steps through 4-byte words. Example: MetaSize 16 gives counta 0 to 3, four
         ' words.
-        For counta = 0 To ((CDbl(TagInfo.MetaSize) - 4) / 4)
+        For counta = 0 To ((TagInfo.MetaSize - 4) / 4)
             reader.BaseStream.Seek(counta * 4, SeekOrigin.Begin)
             TempVal = reader.ReadInt32()
             ' Only a word whose converted target lies strictly inside this meta counts as a
             ' reflexive. The stored value is relative to the meta start, so FixReflexives can
             ' rebase it. Example: MetaOffset 0x5000, target 0x5010 stores 16.
-            If (TempVal - HaloMap.Magic > CDbl(TagInfo.MetaOffset)) And (TempVal - HaloMap.Magic < CDbl(TagInfo.MetaOffset + TagInfo.MetaSize)) Then
-                SW.WriteLine("Reflexive|" & CLng(reader.BaseStream.Position) - 4 & "|" & (CDbl(TempVal) - CDbl(TagInfo.MetaOffset) - CDbl(HaloMap.Magic)))
+            If (TempVal - HaloMap.Magic > TagInfo.MetaOffset) And (TempVal - HaloMap.Magic < TagInfo.MetaOffset + TagInfo.MetaSize) Then
+                SW.WriteLine("Reflexive|" & reader.BaseStream.Position - 4 & "|" & (CDbl(TempVal) - CDbl(TagInfo.MetaOffset) - CDbl(HaloMap.Magic)))
             Else
                 reader.BaseStream.Seek(counta * 4, SeekOrigin.Begin)
                 Dim temp As String
@@ -391,7 +390,7 @@ Public Class frmMain
                     TempVal = reader.ReadInt32()
                     TempVal2 = LocateByID(TempVal)
                     If TempVal2 > 0 Then
-                        SW.WriteLine("Dependency|" & CLng(reader.BaseStream.Position) - 4 & "|" & GetFilename(TempVal2) & "|" & GetTagType1(TempVal2))
+                        SW.WriteLine("Dependency|" & reader.BaseStream.Position - 4 & "|" & GetFilename(TempVal2) & "|" & GetTagType1(TempVal2))
                     End If
                 End If
             End If
@@ -425,11 +424,11 @@ Public Class frmMain
             MapFile.Close()
             Return "Cannot inject."
         End If
-        ' A shorter meta has the rest of the old meta's space zero-filled. CByte("0") is 0.
+        ' A shorter meta has the rest of the old meta's space zero-filled.
         If (MetaFile.BaseStream.Length < Me.TagInfo.MetaSize) Then
             MapFile.BaseStream.Seek(Me.TagInfo.MetaOffset + MetaFile.BaseStream.Length, SeekOrigin.Begin)
             For counta = 1 To CInt(Me.TagInfo.MetaSize - MetaFile.BaseStream.Length)
-                MapFile.BaseStream.WriteByte(CByte("0"))
+                MapFile.BaseStream.WriteByte(0)
             Next counta
         End If
         MetaFile.Close()
@@ -477,13 +476,13 @@ Public Class frmMain
         Dim temp As String
         Dim temp2 As String
         Dim temp3 As Integer
-        For counta = 0 To ((CDbl(TagInfo.MetaSize) - 4) / 4)
+        For counta = 0 To ((TagInfo.MetaSize - 4) / 4)
             reader.BaseStream.Seek(counta * 4, SeekOrigin.Begin)
             temp = Chr(reader.ReadByte()) & Chr(reader.ReadByte()) & Chr(reader.ReadByte()) & Chr(reader.ReadByte())
             If IsTag(ReverseString(temp)) = True Then
                 reader.BaseStream.Seek(reader.BaseStream.Position + 8, SeekOrigin.Begin)
-                temp2 = CInt(reader.ReadInt32())
-                temp3 = LocateByID(CInt(temp2))
+                temp2 = reader.ReadInt32()
+                temp3 = LocateByID(temp2)
                 If temp3 > 0 Then
                     ' The ident in the map must still equal the cached one for the entry to be
                     ' listed. Entries that fail this check are not added to either list.
@@ -492,17 +491,17 @@ Public Class frmMain
                         ' lstDependInfo stays index-parallel to lstDependencies. Its entries are
                         ' "absolute map offset|class|hex ident", and btnSwapDepend writes to that
                         ' offset.
-                        lstDependInfo.Items.Add(CDbl(reader.BaseStream.Position - 4) + CDbl(TagInfo.MetaOffset) & "|" & ReverseString(temp) & "|" & Hex(temp2))
+                        lstDependInfo.Items.Add(reader.BaseStream.Position - 4 + TagInfo.MetaOffset & "|" & ReverseString(temp) & "|" & Hex(temp2))
                     End If
                 Else
                     ' temp2 holds the ident as a string. Hex of Integer -1 and Hex of 4294967295
                     ' are both "FFFFFFFF", so this matches the -1 ident.
-                    If Hex(temp2) = Hex(CLng(4294967295)) Then
+                    If Hex(temp2) = Hex(4294967295) Then
                         lstDependencies.Items.Add(ReverseString(temp) & " - Nulled Out")
-                        lstDependInfo.Items.Add(CDbl(reader.BaseStream.Position - 4) + CDbl(TagInfo.MetaOffset) & "|" & ReverseString(temp) & "|" & Hex(temp2))
+                        lstDependInfo.Items.Add(reader.BaseStream.Position - 4 + TagInfo.MetaOffset & "|" & ReverseString(temp) & "|" & Hex(temp2))
                     Else
                         lstDependencies.Items.Add(ReverseString(temp) & " - Unknown Dependency")
-                        lstDependInfo.Items.Add(CDbl(reader.BaseStream.Position - 4) + CDbl(TagInfo.MetaOffset) & "|" & ReverseString(temp) & "|" & Hex(temp2))
+                        lstDependInfo.Items.Add(reader.BaseStream.Position - 4 + TagInfo.MetaOffset & "|" & ReverseString(temp) & "|" & Hex(temp2))
                     End If
                 End If
             End If
@@ -586,8 +585,8 @@ Public Class frmMain
             For counto = 0 To (trwTags.GetNodeCount(False) - 1)
                 If trwTags.Nodes(counto).Tag = temp Then
                     reader.BaseStream.Seek(HaloMap.IndexOffset + ((counta - 1) * &H20) + &H10, SeekOrigin.Begin)
-                    temp4 = CDbl(CInt(reader.ReadInt32()))
-                    temp4 = temp4 - CDbl(HaloMap.Magic)
+                    temp4 = reader.ReadInt32()
+                    temp4 = temp4 - HaloMap.Magic
                     reader.BaseStream.Seek(temp4, SeekOrigin.Begin)
                     temp3 = 1
                     s = ""
@@ -652,7 +651,7 @@ Public Class frmMain
             Dim Temp5 As String
             Dim Temp6 As String
             Dim Temp7 As Integer
-            MetaSize = CInt(GetMetaSize(TagNumber))
+            MetaSize = GetMetaSize(TagNumber)
             MetaOffset = CInt(GetMetaOffset(TagNumber))
             ' The .meta must be written before SaveReflexiveFile and the loop below, since both
             ' read it back from disk.
@@ -728,7 +727,7 @@ Public Class frmMain
             reader.BaseStream.Seek(counta * 4, SeekOrigin.Begin)
             TempVal = reader.ReadInt32()
             If ((TempVal - HaloMap.Magic > MetaOffset) And (TempVal - HaloMap.Magic < MetaOffset + MetaSize)) Then
-                SW.WriteLine("Reflexive|" & CLng(reader.BaseStream.Position) - 4 & "|" & (TempVal - MetaOffset - HaloMap.Magic))
+                SW.WriteLine("Reflexive|" & reader.BaseStream.Position - 4 & "|" & (TempVal - MetaOffset - HaloMap.Magic))
             Else
                 reader.BaseStream.Seek(counta * 4, SeekOrigin.Begin)
                 Dim temp As String
@@ -738,7 +737,7 @@ Public Class frmMain
                     TempVal = reader.ReadInt32()
                     TempVal2 = LocateByID(TempVal)
                     If TempVal2 > 0 Then
-                        SW.WriteLine("Dependency|" & CLng(reader.BaseStream.Position) - 4 & "|" & GetFilename(TempVal2) & "|" & GetTagType1(TempVal2))
+                        SW.WriteLine("Dependency|" & reader.BaseStream.Position - 4 & "|" & GetFilename(TempVal2) & "|" & GetTagType1(TempVal2))
                     End If
                 End If
             End If
@@ -1103,7 +1102,7 @@ Public Class frmMain
             HaloMap.NOTS = reader.ReadInt32()
 
             reader.BaseStream.Seek(HaloMap.IndexHeader, SeekOrigin.Begin)
-            HaloMap.HeaderLength = CInt(reader.ReadByte())
+            HaloMap.HeaderLength = reader.ReadByte()
             reader.BaseStream.Seek(HaloMap.IndexHeader, SeekOrigin.Begin)
             HaloMap.IndexPointer = reader.ReadInt32()
             ' Each map pointer minus Magic is a file offset. HeaderLength is the low byte of the
@@ -1163,8 +1162,8 @@ Public Class frmMain
                 For counto = 0 To (trwTags.GetNodeCount(False) - 1)
                     If trwTags.Nodes(counto).Tag = temp Then
                         reader.BaseStream.Seek((HaloMap.IndexOffset + ((counta - 1) * &H20)) + &H10, SeekOrigin.Begin)
-                        temp4 = CDbl(CInt(reader.ReadInt32()))
-                        temp4 = temp4 - CDbl(HaloMap.Magic)
+                        temp4 = reader.ReadInt32()
+                        temp4 = temp4 - HaloMap.Magic
                         reader.BaseStream.Seek(temp4, SeekOrigin.Begin)
                         temp3 = 1
                         While temp3 <> 0
@@ -1283,7 +1282,7 @@ Public Class frmMain
                     ScanMeta(Application.StartupPath & "\temp.meta")
                     Application.DoEvents()
                 Else
-                    GUI = New XMLLib.XMLGUI(HaloMap, TagInfo.TagType1, TagInfo.TagNumber, CInt(TagInfo.MetaOffset))
+                    GUI = New XMLLib.XMLGUI(HaloMap, TagInfo.TagType1, TagInfo.TagNumber, TagInfo.MetaOffset)
                     GUI.visible = True
                     lasttag = TagInfo.TagType1
                     ' A class the editor GUI does not handle is unloaded, and the panel is hidden.
@@ -1332,7 +1331,7 @@ Public Class frmMain
             If trwTags.Nodes(counta).Text = "[" & Split(lstDependInfo.Items(lstDependInfo.SelectedIndex), "|")(1) & "] " & DefineTagType(Split(lstDependInfo.Items(lstDependInfo.SelectedIndex), "|")(1)) Then
                 For counta2 = 0 To (trwTags.Nodes(counta).GetNodeCount(False) - 1)
                     cmbDependToSwap.Items.Add(trwTags.Nodes(counta).Nodes(counta2).Text)
-                    cmbDependIdents.Items.Add(GetIdent(CDbl(Val(trwTags.Nodes(counta).Nodes(counta2).Tag))))
+                    cmbDependIdents.Items.Add(GetIdent(Val(trwTags.Nodes(counta).Nodes(counta2).Tag)))
                 Next counta2
                 Exit For
             End If
@@ -1389,10 +1388,9 @@ failure:
         If TagInfo.TagNumber = 0 Then Exit Sub
         If Not chkRecursive.Checked Then
 
-            Dim FirstTemp() As String = Split(trwTags.SelectedNode.Text, "\")
-            Dim SecondTemp As String = FirstTemp(UBound(FirstTemp))
+            Dim strSplit() As String = Split(trwTags.SelectedNode.Text, "\")
 
-            sfdSave.FileName = SecondTemp & "[" & TagInfo.TagType1 & "].meta"
+            sfdSave.FileName = strSplit(UBound(strSplit)) & "[" & TagInfo.TagType1 & "].meta"
 
             If sfdSave.ShowDialog() = DialogResult.Cancel Then Exit Sub
             If sfdSave.FileName = "" Then Exit Sub
@@ -1464,7 +1462,7 @@ failure:
             ScanMeta(Application.StartupPath & "\temp.meta")
             Application.DoEvents()
         Else
-            GUI = New XMLLib.XMLGUI(HaloMap, TagInfo.TagType1, TagInfo.TagNumber, CInt(TagInfo.MetaOffset))
+            GUI = New XMLLib.XMLGUI(HaloMap, TagInfo.TagType1, TagInfo.TagNumber, TagInfo.MetaOffset)
             GUI.visible = True
             lasttag = TagInfo.TagType1
             If Not GUI.TagHandled Then
