@@ -40,18 +40,18 @@ Public Function SwapEndian(HexIntAsStringHere, IsSpacedTrueOrFalse) As String
     End If
 
     If IsSpacedTrueOrFalse = True Then
-        Dim StrungY1 As String
-        Dim StrungY2 As String
-        Dim StrungY3 As String
-        Dim StrungY4 As String
+        Dim Strung1 As String
+        Dim Strung2 As String
+        Dim Strung3 As String
+        Dim Strung4 As String
 
         ' In spaced form each byte starts 3 characters after the previous one (2 hex digits plus a
         ' space).
-        StrungY1 = Mid(HexIntAsStringHere, 1, 2)
-        StrungY2 = Mid(HexIntAsStringHere, 4, 2)
-        StrungY3 = Mid(HexIntAsStringHere, 7, 2)
-        StrungY4 = Mid(HexIntAsStringHere, 10, 2)
-        SwapEndian = StrungY4 & " " & StrungY3 & " " & StrungY2 & " " & StrungY1
+        Strung1 = Mid(HexIntAsStringHere, 1, 2)
+        Strung2 = Mid(HexIntAsStringHere, 4, 2)
+        Strung3 = Mid(HexIntAsStringHere, 7, 2)
+        Strung4 = Mid(HexIntAsStringHere, 10, 2)
+        SwapEndian = Strung4 & " " & Strung3 & " " & Strung2 & " " & Strung1
     End If
 End Function
 
@@ -435,16 +435,16 @@ End Function
 ''' </summary>
 Public Function HexToDec#(strdata)
     Dim t As String
-    Dim strTemp2 As String
+    Dim UpperDigit As String
     ' The loop bound is fixed when the loop starts, so it still runs once per original character
     ' even though strdata gets shorter inside the loop.
     For i As Integer = 1 To Len(strdata)
         t = Left(strdata, 1)
-        strTemp2 = UCase(t)
+        UpperDigit = UCase(t)
 
         ' Only A to F (either case) become numbers here. Digits stay as text for Val, and any
         ' other character gives Val 0.
-        Select Case (strTemp2)
+        Select Case (UpperDigit)
             Case "F"
                 ' The number is stored in the String t as "15", which Val turns back into 15.
                 t = 15

@@ -289,9 +289,9 @@ Public Class frmMain
     ''' while this one holds it.
     ''' </summary>
     Public Function FixReflexives(ByVal Filename) As String
-        Dim reader As BinaryWriter
+        Dim writer As BinaryWriter
         Dim fs As New FileStream(HaloMap.MapFile, FileMode.Open)
-        reader = New BinaryWriter(fs)
+        writer = New BinaryWriter(fs)
         Dim strSplit() As String
         Dim temp As Integer
         Dim d As String = ReadFile(Filename)
@@ -305,24 +305,24 @@ Public Class frmMain
                 ' Relative targets are turned back into absolute pointers for the current
                 ' MetaOffset. Internal pointers stay valid even when the meta came from another
                 ' offset or map.
-                reader.BaseStream.Seek(Val(strSplit(1)) + TagInfo.MetaOffset, SeekOrigin.Begin)
+                writer.BaseStream.Seek(Val(strSplit(1)) + TagInfo.MetaOffset, SeekOrigin.Begin)
                 temp = CInt(Val(strSplit(2)) + TagInfo.MetaOffset + HaloMap.Magic)
-                reader.Write(temp)
+                writer.Write(temp)
             ElseIf strSplit(0) = "Dependency" Then
                 Dim intTagIndex As Integer
                 ' The argument order is class, then filename. In the line that order is reversed.
                 ' A dependency with no tag of the same class and filename is left as injected.
                 intTagIndex = LocateByTagClassAndFilename(strSplit(3), strSplit(2))
                 If intTagIndex > 0 Then
-                    reader.BaseStream.Seek(Val(strSplit(1)) + TagInfo.MetaOffset, SeekOrigin.Begin)
+                    writer.BaseStream.Seek(Val(strSplit(1)) + TagInfo.MetaOffset, SeekOrigin.Begin)
                     temp = Me.Idents(intTagIndex)
-                    reader.Write(temp)
+                    writer.Write(temp)
                 End If
             End If
         Next ctrReflexives
-        reader.Close()
+        writer.Close()
         fs.Close()
-        reader = Nothing
+        writer = Nothing
         fs = Nothing
     End Function
     ''' <summary>
@@ -364,7 +364,7 @@ Public Class frmMain
         reader = New BinaryReader(fs)
 
         Dim TempVal As Integer
-        Dim TempVal2 As Integer
+        Dim DependencyNumber As Integer
         Dim SW As StreamWriter = System.IO.File.CreateText(Filename2)
         SW.NewLine = vbCrLf
         Dim counta As Integer
@@ -388,9 +388,9 @@ Public Class frmMain
                 If IsTag(ReverseString(temp)) = True Then
                     reader.BaseStream.Seek(counta * 4 + 12, SeekOrigin.Begin)
                     TempVal = reader.ReadInt32()
-                    TempVal2 = LocateByID(TempVal)
-                    If TempVal2 > 0 Then
-                        SW.WriteLine("Dependency|" & reader.BaseStream.Position - 4 & "|" & GetFilename(TempVal2) & "|" & GetTagType1(TempVal2))
+                    DependencyNumber = LocateByID(TempVal)
+                    If DependencyNumber > 0 Then
+                        SW.WriteLine("Dependency|" & reader.BaseStream.Position - 4 & "|" & GetFilename(DependencyNumber) & "|" & GetTagType1(DependencyNumber))
                     End If
                 End If
             End If
@@ -474,34 +474,34 @@ Public Class frmMain
         cmbDependIdents.Items.Clear()
         Dim counta As Integer
         Dim temp As String
-        Dim temp2 As String
-        Dim temp3 As Integer
+        Dim Ident As String
+        Dim DependencyNumber As Integer
         For counta = 0 To ((TagInfo.MetaSize - 4) / 4)
             reader.BaseStream.Seek(counta * 4, SeekOrigin.Begin)
             temp = Chr(reader.ReadByte()) & Chr(reader.ReadByte()) & Chr(reader.ReadByte()) & Chr(reader.ReadByte())
             If IsTag(ReverseString(temp)) = True Then
                 reader.BaseStream.Seek(reader.BaseStream.Position + 8, SeekOrigin.Begin)
-                temp2 = reader.ReadInt32()
-                temp3 = LocateByID(temp2)
-                If temp3 > 0 Then
+                Ident = reader.ReadInt32()
+                DependencyNumber = LocateByID(Ident)
+                If DependencyNumber > 0 Then
                     ' The ident in the map must still equal the cached one for the entry to be
                     ' listed. Entries that fail this check are not added to either list.
-                    If GetIdent(temp3) = temp2 Then
-                        lstDependencies.Items.Add(ReverseString(temp) & " - " & GetFilename(temp3))
+                    If GetIdent(DependencyNumber) = Ident Then
+                        lstDependencies.Items.Add(ReverseString(temp) & " - " & GetFilename(DependencyNumber))
                         ' lstDependInfo stays index-parallel to lstDependencies. Its entries are
                         ' "absolute map offset|class|hex ident", and btnSwapDepend writes to that
                         ' offset.
-                        lstDependInfo.Items.Add(reader.BaseStream.Position - 4 + TagInfo.MetaOffset & "|" & ReverseString(temp) & "|" & Hex(temp2))
+                        lstDependInfo.Items.Add(reader.BaseStream.Position - 4 + TagInfo.MetaOffset & "|" & ReverseString(temp) & "|" & Hex(Ident))
                     End If
                 Else
-                    ' temp2 holds the ident as a string. Hex of Integer -1 and Hex of 4294967295
+                    ' Ident holds the ident as a string. Hex of Integer -1 and Hex of 4294967295
                     ' are both "FFFFFFFF", so this matches the -1 ident.
-                    If Hex(temp2) = Hex(4294967295) Then
+                    If Hex(Ident) = Hex(4294967295) Then
                         lstDependencies.Items.Add(ReverseString(temp) & " - Nulled Out")
-                        lstDependInfo.Items.Add(reader.BaseStream.Position - 4 + TagInfo.MetaOffset & "|" & ReverseString(temp) & "|" & Hex(temp2))
+                        lstDependInfo.Items.Add(reader.BaseStream.Position - 4 + TagInfo.MetaOffset & "|" & ReverseString(temp) & "|" & Hex(Ident))
                     Else
                         lstDependencies.Items.Add(ReverseString(temp) & " - Unknown Dependency")
-                        lstDependInfo.Items.Add(reader.BaseStream.Position - 4 + TagInfo.MetaOffset & "|" & ReverseString(temp) & "|" & Hex(temp2))
+                        lstDependInfo.Items.Add(reader.BaseStream.Position - 4 + TagInfo.MetaOffset & "|" & ReverseString(temp) & "|" & Hex(Ident))
                     End If
                 End If
             End If
@@ -550,8 +550,8 @@ Public Class frmMain
         Dim counta As Integer
         Dim temp As String
         Dim exists As Boolean
-        Dim temp4 As Double
-        Dim temp3 As Byte
+        Dim NameOffset As Double
+        Dim NameByte As Byte
         Dim s As String
         Dim counto As Integer
         ' First pass: one root node per distinct class, whose Tag is the class code. The same
@@ -585,15 +585,15 @@ Public Class frmMain
             For counto = 0 To (trwTags.GetNodeCount(False) - 1)
                 If trwTags.Nodes(counto).Tag = temp Then
                     reader.BaseStream.Seek(HaloMap.IndexOffset + ((counta - 1) * &H20) + &H10, SeekOrigin.Begin)
-                    temp4 = reader.ReadInt32()
-                    temp4 = temp4 - HaloMap.Magic
-                    reader.BaseStream.Seek(temp4, SeekOrigin.Begin)
-                    temp3 = 1
+                    NameOffset = reader.ReadInt32()
+                    NameOffset = NameOffset - HaloMap.Magic
+                    reader.BaseStream.Seek(NameOffset, SeekOrigin.Begin)
+                    NameByte = 1
                     s = ""
-                    While temp3 <> 0
-                        temp3 = reader.ReadByte()
-                        If temp3 <> 0 Then
-                            s = s & Chr(temp3)
+                    While NameByte <> 0
+                        NameByte = reader.ReadByte()
+                        If NameByte <> 0 Then
+                            s = s & Chr(NameByte)
                         End If
                     End While
                     trwTags.Nodes(counto).Nodes.Add(s)
@@ -628,12 +628,12 @@ Public Class frmMain
     Public Function SaveMetaRecursive(ByVal Path, ByVal TagNumber)
         Dim folder As String
         Dim strSplit() As String = Split(GetFilename(TagNumber), "\")
-        Dim Folder2 As String
+        Dim SubFolder As String
         Dim counta2 As Integer
         For counta As Integer = LBound(strSplit) To UBound(strSplit) - 1
-            Folder2 = Folder2 & "\" & strSplit(counta)
+            SubFolder = SubFolder & "\" & strSplit(counta)
         Next counta
-        folder = Replace(Path & "\" & Folder2, "\\", "\")
+        folder = Replace(Path & "\" & SubFolder, "\\", "\")
         ' Stops if the folder built from the tag's filename would resolve outside Path, for
         ' instance through ".." segments.
         If Not IsWithinFolder(Path, folder & "\") Then Exit Function
@@ -646,35 +646,35 @@ Public Class frmMain
         If System.IO.File.Exists(m) = False Then
             Dim MetaOffset As Integer
             Dim MetaSize As Integer
-            Dim Files As FileStream
-            Dim Temp2 As BinaryReader
-            Dim Temp5 As String
-            Dim Temp6 As String
-            Dim Temp7 As Integer
+            Dim fs As FileStream
+            Dim reader As BinaryReader
+            Dim temp As String
+            Dim Ident As Integer
+            Dim DependencyNumber As Integer
             MetaSize = GetMetaSize(TagNumber)
             MetaOffset = CInt(GetMetaOffset(TagNumber))
             ' The .meta must be written before SaveReflexiveFile and the loop below, since both
             ' read it back from disk.
             SaveMeta(m, MetaSize, MetaOffset)
             SaveReflexiveFile(m, m & ".data", MetaSize, MetaOffset)
-            Files = New FileStream(m, FileMode.Open)
-            Temp2 = New BinaryReader(Files)
+            fs = New FileStream(m, FileMode.Open)
+            reader = New BinaryReader(fs)
             For counta2 = 0 To ((GetMetaSize(TagNumber) - 4) / 4)
-                Temp2.BaseStream.Seek(counta2 * 4, SeekOrigin.Begin)
-                Temp5 = Chr(Temp2.ReadByte()) & Chr(Temp2.ReadByte()) & Chr(Temp2.ReadByte()) & Chr(Temp2.ReadByte())
-                If IsTag(ReverseString(Temp5)) = True Then
-                    Temp2.BaseStream.Seek(Temp2.BaseStream.Position + 8, SeekOrigin.Begin)
-                    Temp6 = CStr(CInt(Temp2.ReadInt32()))
-                    Temp7 = CInt(Me.LocateByID(CInt(Temp6)))
-                    If Temp7 > 0 Then
-                        SaveMetaRecursive(Path, Temp7)
+                reader.BaseStream.Seek(counta2 * 4, SeekOrigin.Begin)
+                temp = Chr(reader.ReadByte()) & Chr(reader.ReadByte()) & Chr(reader.ReadByte()) & Chr(reader.ReadByte())
+                If IsTag(ReverseString(temp)) = True Then
+                    reader.BaseStream.Seek(reader.BaseStream.Position + 8, SeekOrigin.Begin)
+                    Ident = reader.ReadInt32()
+                    DependencyNumber = CInt(Me.LocateByID(Ident))
+                    If DependencyNumber > 0 Then
+                        SaveMetaRecursive(Path, DependencyNumber)
                     End If
                 End If
             Next counta2
-            Temp2.Close()
-            Files.Close()
-            Temp2 = Nothing
-            Files = Nothing
+            reader.Close()
+            fs.Close()
+            reader = Nothing
+            fs = Nothing
         End If
     End Function
 
@@ -719,7 +719,7 @@ Public Class frmMain
         reader = New BinaryReader(fs)
 
         Dim TempVal As Integer
-        Dim TempVal2 As Integer
+        Dim DependencyNumber As Integer
         Dim SW As StreamWriter = System.IO.File.CreateText(Filename2)
         SW.NewLine = vbCrLf
         Dim counta As Integer
@@ -735,9 +735,9 @@ Public Class frmMain
                 If IsTag(ReverseString(temp)) = True Then
                     reader.BaseStream.Seek(counta * 4 + 12, SeekOrigin.Begin)
                     TempVal = reader.ReadInt32()
-                    TempVal2 = LocateByID(TempVal)
-                    If TempVal2 > 0 Then
-                        SW.WriteLine("Dependency|" & reader.BaseStream.Position - 4 & "|" & GetFilename(TempVal2) & "|" & GetTagType1(TempVal2))
+                    DependencyNumber = LocateByID(TempVal)
+                    If DependencyNumber > 0 Then
+                        SW.WriteLine("Dependency|" & reader.BaseStream.Position - 4 & "|" & GetFilename(DependencyNumber) & "|" & GetTagType1(DependencyNumber))
                     End If
                 End If
             End If
@@ -1128,8 +1128,8 @@ Public Class frmMain
             Dim counta As Integer
             Dim temp As String
             Dim exists As Boolean
-            Dim temp4 As Double
-            Dim temp3 As Byte
+            Dim NameOffset As Double
+            Dim NameByte As Byte
             Dim s As String
             Dim counto As Integer
 
@@ -1162,14 +1162,14 @@ Public Class frmMain
                 For counto = 0 To (trwTags.GetNodeCount(False) - 1)
                     If trwTags.Nodes(counto).Tag = temp Then
                         reader.BaseStream.Seek((HaloMap.IndexOffset + ((counta - 1) * &H20)) + &H10, SeekOrigin.Begin)
-                        temp4 = reader.ReadInt32()
-                        temp4 = temp4 - HaloMap.Magic
-                        reader.BaseStream.Seek(temp4, SeekOrigin.Begin)
-                        temp3 = 1
-                        While temp3 <> 0
-                            temp3 = reader.ReadByte()
-                            If temp3 <> 0 Then
-                                s = s & Chr(temp3)
+                        NameOffset = reader.ReadInt32()
+                        NameOffset = NameOffset - HaloMap.Magic
+                        reader.BaseStream.Seek(NameOffset, SeekOrigin.Begin)
+                        NameByte = 1
+                        While NameByte <> 0
+                            NameByte = reader.ReadByte()
+                            If NameByte <> 0 Then
+                                s = s & Chr(NameByte)
                             End If
                         End While
                         trwTags.Nodes(counto).Nodes.Add(s)
@@ -1355,20 +1355,20 @@ failure:
     Private Sub btnSwapDepend_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSwapDepend.Click
         On Error GoTo failure
         Dim fs As New FileStream(HaloMap.MapFile, FileMode.Open)
-        Dim reader As BinaryWriter
-        reader = New BinaryWriter(fs)
-        Dim tempValue As Integer
-        tempValue = CInt(Val(cmbDependIdents.Text))
+        Dim writer As BinaryWriter
+        writer = New BinaryWriter(fs)
+        Dim Ident As Integer
+        Ident = CInt(Val(cmbDependIdents.Text))
         ' The chosen ident is written as an Int32 at the absolute offset saved by ScanMeta. Both
         ' lists are then updated in place so they match the map without a rescan.
-        reader.BaseStream.Seek(Val(Split(lstDependInfo.Items(lstDependInfo.SelectedIndex), "|")(0)), SeekOrigin.Begin)
-        reader.Write(tempValue)
+        writer.BaseStream.Seek(Val(Split(lstDependInfo.Items(lstDependInfo.SelectedIndex), "|")(0)), SeekOrigin.Begin)
+        writer.Write(Ident)
         lstDependInfo.Items(lstDependInfo.SelectedIndex) = Split(lstDependInfo.Items(lstDependInfo.SelectedIndex), "|")(0) & "|" & Split(lstDependInfo.Items(lstDependInfo.SelectedIndex), "|")(1) & "|" & Hex(cmbDependIdents.Text)
         lstDependencies.Items(lstDependencies.SelectedIndex) = Split(lstDependencies.Items(lstDependencies.SelectedIndex), " - ")(0) & " - " & cmbDependToSwap.Text
         MsgBox("Swapping dependencies done!")
-        reader.Close()
+        writer.Close()
         fs.Close()
-        reader = Nothing
+        writer = Nothing
         fs = Nothing
 
         Exit Sub
